@@ -500,10 +500,10 @@ Public Class Form1
         Dim extIP As String = ""
         Try
             Dim client As WebClient = New WebClient()
-            extIP = client.DownloadString("http://publicip.example")
+            Dim answer As String = client.DownloadString("http://publicip.example")
             ' Takes the first dotted quad in the response. If there is none, indexing (0) throws,
             ' extIP stays "" and "PUBLIC IP N/A" is logged.
-            extIP = New Regex("\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}").Matches(extIP)(0).ToString()
+            extIP = New Regex("\d{1,3}\.\d{1,3}\.\d{1,3}\.\d{1,3}").Matches(answer)(0).ToString()
         Catch ex As Exception
 
         End Try
