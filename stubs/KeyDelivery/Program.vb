@@ -56,7 +56,7 @@ Module Program
                 answer = Envelope("<" & operation & "Response xmlns=""" & ServiceNamespace & """><" & operation & "Result>" & SecurityElement.Escape(Perform(operation, body)) & "</" & operation & "Result></" & operation & "Response>")
             Catch ex As Exception
                 status = "500 Internal Server Error"
-                answer = Envelope("<soap:Fault><faultcode>soap:Client</faultcode><faultstring>" & SecurityElement.Escape(ex.Message) & "</faultstring></soap:Fault>")
+                answer = Envelope("<soap:Fault><faultcode>soap:Client</faultcode><faultstring>" & SecurityElement.Escape(ex.Message) & "</faultstring><detail /></soap:Fault>")
             End Try
         End If
         Dim content = Encoding.UTF8.GetBytes(answer)
