@@ -15,6 +15,7 @@ Public Class KeyDeliveryStandIn
 
     Public Sub Dispose() Implements IDisposable.Dispose
         service.Kill()
+        Directory.Delete(Folder, True)
     End Sub
 End Class
 

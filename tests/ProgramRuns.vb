@@ -39,6 +39,9 @@ Public Class ProgramRuns
 
     Public Sub Dispose() Implements IDisposable.Dispose
         lookup.Stop()
+        For Each run In {Main, Fallback, ShortCode, NoIni}
+            Directory.Delete(run.Folder, True)
+        Next
     End Sub
 End Class
 
