@@ -55,8 +55,7 @@ Partial Class Form1
         Me.sqlserverstringpassword.Name = "sqlserverstringpassword"
         Me.sqlserverstringpassword.Size = New System.Drawing.Size(536, 30)
         Me.sqlserverstringpassword.TabIndex = 282
-        Me.sqlserverstringpassword.Text = "Data Source=.\APOLLOMED;Initial Catalog=EDTV2;user id=sa;password=<password>;Trus" & _
-            "ted_Connection=yes;Connection Timeout=5"
+        Me.sqlserverstringpassword.Text = "Data Source=.\APOLLOMED;Initial Catalog=EDTV2;Trusted_Connection=yes;Connection Timeout=5"
         '
         'Label8
         '

@@ -71,7 +71,7 @@ Public Class Form1
     End Sub
     Public Sub getversionofsqlserverinstalled()
 
-        Dim sourceconstring As String = "Data Source=.\APOLLOMED;Initial Catalog=master;user id=sa;password=<password>;Trusted_Connection=yes;Connection Timeout=5"
+        Dim sourceconstring As String = "Data Source=.\APOLLOMED;Initial Catalog=master;Trusted_Connection=yes;Connection Timeout=5"
         Dim SourceConfigcon As New SqlConnection(sourceconstring)
         Try
             Dim PathQuerySource As String = "SELECT @@version"
@@ -98,7 +98,7 @@ Public Class Form1
         ' Any exception from this query, including a failed connection, is reported as "NO EDTV2
         ' DB Found".
         Try
-            Dim PathQuerySourceedtv2 As String = "SELECT @@version FROM EDTV2 |.dbo |.SourceConfiguration |"
+            Dim PathQuerySourceedtv2 As String = "SELECT @@version FROM EDTV2.dbo.SourceConfiguration"
             Dim PathcomandSourceedtv2 As New SqlDataAdapter(PathQuerySourceedtv2, SourceConfigconedtv2)
             Dim getdirectoryDSedtv2 As New DataSet
             PathcomandSourceedtv2.Fill(getdirectoryDSedtv2, "getdirectory")
@@ -161,16 +161,18 @@ Public Class Form1
                     Dim startInfo As New ProcessStartInfo
                     startInfo.FileName = "msiexec.exe"
                     ' /qb shows basic progress only and /norestart suppresses any reboot.
-                    ' WaitForExit(180000) waits at most 3 minutes. The OK text is added when it
-                    ' returns, whether msiexec finished or the wait ran out, and the exit code is
-                    ' not read.
+                    ' WaitForExit(180000) waits at most 3 minutes. If msiexec still runs then,
+                    ' ExitCode throws; an exit code other than 0 or 3010 (installed, restart left to
+                    ' later) is thrown too. Either failure is logged and clears successornot.
                     startInfo.Arguments = " /qb /i C:\Apolloshared\64bitSQLSysClrTypes.msi ALLUSERS=1 /norestart"
                     process.StartInfo = startInfo
                     process.Start()
                     process.WaitForExit(180000)
+                    If process.ExitCode <> 0 AndAlso process.ExitCode <> 3010 Then Throw New Exception("Exit Code " & process.ExitCode)
                     installmessage = installmessage & "SQLSysClrTypes.msi Installed OK | " & vbCrLf
                 Catch ex As Exception
                     installmessage = installmessage & "SQLSysClrTypes.msi " & ex.Message & " | " & vbCrLf
+                    successornot = False
                 End Try
                 '64Bit SQLSharedManagementObjects
                 Try
@@ -181,14 +183,16 @@ Public Class Form1
                     process.StartInfo = startInfo
                     process.Start()
                     process.WaitForExit(180000)
+                    If process.ExitCode <> 0 AndAlso process.ExitCode <> 3010 Then Throw New Exception("Exit Code " & process.ExitCode)
                     installmessage = installmessage & "SharedManagementObjects.msi Installed OK | " & vbCrLf
                 Catch ex As Exception
                     installmessage = installmessage & "SharedManagementObjects.msi " & ex.Message & " | " & vbCrLf
+                    successornot = False
                 End Try
                 '32Bit SQLSysClrTypes
                 Try
-                    ' The 32-bit results on a 64-bit OS are not recorded, and their exceptions are
-                    ' discarded.
+                    ' The 32-bit results on a 64-bit OS are not logged, but a failure still clears
+                    ' successornot.
                     Dim process As New Process
                     Dim startInfo As New ProcessStartInfo
                     startInfo.FileName = "msiexec.exe"
@@ -196,8 +200,9 @@ Public Class Form1
                     process.StartInfo = startInfo
                     process.Start()
                     process.WaitForExit(180000)
+                    If process.ExitCode <> 0 AndAlso process.ExitCode <> 3010 Then Throw New Exception("Exit Code " & process.ExitCode)
                 Catch ex As Exception
-
+                    successornot = False
                 End Try
                 '32Bit SharedManagementObjects
                 Try
@@ -208,8 +213,9 @@ Public Class Form1
                     process.StartInfo = startInfo
                     process.Start()
                     process.WaitForExit(180000)
+                    If process.ExitCode <> 0 AndAlso process.ExitCode <> 3010 Then Throw New Exception("Exit Code " & process.ExitCode)
                 Catch ex As Exception
-
+                    successornot = False
                 End Try
 
             Else
@@ -222,9 +228,11 @@ Public Class Form1
                     process.StartInfo = startInfo
                     process.Start()
                     process.WaitForExit(180000)
+                    If process.ExitCode <> 0 AndAlso process.ExitCode <> 3010 Then Throw New Exception("Exit Code " & process.ExitCode)
                     installmessage = installmessage & "SQLSysClrTypes.msi Installed OK |" & vbCrLf
                 Catch ex As Exception
                     installmessage = installmessage & "SQLSysClrTypes.msi " & ex.Message & " | " & vbCrLf
+                    successornot = False
                 End Try
                 'MSI 32BIT - SharedManagementObjects
                 Try
@@ -235,9 +243,11 @@ Public Class Form1
                     process.StartInfo = startInfo
                     process.Start()
                     process.WaitForExit(180000)
+                    If process.ExitCode <> 0 AndAlso process.ExitCode <> 3010 Then Throw New Exception("Exit Code " & process.ExitCode)
                     installmessage = installmessage & "SharedManagementObjects.msi Installed OK |" & vbCrLf
                 Catch ex As Exception
                     installmessage = installmessage & "SharedManagementObjects.msi " & ex.Message & " | " & vbCrLf
+                    successornot = False
                 End Try
             End If
 
@@ -474,14 +484,14 @@ Public Class Form1
                     ' Lines with "%" are skipped, which excludes scoped IPv6 addresses such as
                     ' fe80::1%12.
                     If Not line1.Contains("%") Then
-                        If line1.Contains("192.") Then
+                        If line1.Replace("IP Address : ", "").StartsWith("192.") Then
                             ' "".Trim is "", so this only strips the "IP Address : " prefix.
                             ipfound.Text = line1.Replace("IP Address : ", "".Trim)
                         End If
-                        If line1.Contains("172.") Then
+                        If line1.Replace("IP Address : ", "").StartsWith("172.") Then
                             ipfound.Text = line1.Replace("IP Address : ", "".Trim)
                         End If
-                        If line1.Contains("10.") Then
+                        If line1.Replace("IP Address : ", "").StartsWith("10.") Then
                             ipfound.Text = line1.Replace("IP Address : ", "".Trim)
                             Exit For
                         End If
