@@ -31,7 +31,7 @@ Public Class Form1
     Dim successornot = True
     Dim ifpilotdontgetreportversionsviapostres = False
     Dim osversion = "64 Bit"
-    Dim sqlserversion = CStr("Cannot Obtain SQLServer Version")
+    Dim sqlserversion = "Cannot Obtain SQLServer Version"
 
     ''' <summary>
     ''' The order matters. C:\Apolloshared is created before runmsi unpacks into it and
@@ -57,8 +57,8 @@ Public Class Form1
     ''' </summary>
     Public Sub osversioncheck()
         Dim osversionpath As String
-        osversionpath = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\".Trim
-        If osversionpath.ToString.Contains("86") Then
+        osversionpath = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\"
+        If osversionpath.Contains("86") Then
             osversion = "64 Bit"
         Else
             osversion = "32 Bit"
@@ -412,7 +412,7 @@ Public Class Form1
         'DIFFERENTIATE 64BIT OS's!
         Try
             ' The path ends in "\", so "Apollosoft\" can be appended directly.
-            progfilepathfound = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\".ToString.Trim
+            progfilepathfound = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\"
             If progfilepathfound.Contains("86") Then
                 osversionfound = "64 Bit"
                 postinstallpathfound = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\PostgreSQL\Installations\postgresql-x64-9.4", "Base Directory", Nothing)
@@ -485,14 +485,13 @@ Public Class Form1
                     ' fe80::1%12.
                     If Not line1.Contains("%") Then
                         If line1.Replace("IP Address : ", "").StartsWith("192.") Then
-                            ' "".Trim is "", so this only strips the "IP Address : " prefix.
-                            ipfound.Text = line1.Replace("IP Address : ", "".Trim)
+                            ipfound.Text = line1.Replace("IP Address : ", "")
                         End If
                         If line1.Replace("IP Address : ", "").StartsWith("172.") Then
-                            ipfound.Text = line1.Replace("IP Address : ", "".Trim)
+                            ipfound.Text = line1.Replace("IP Address : ", "")
                         End If
                         If line1.Replace("IP Address : ", "").StartsWith("10.") Then
-                            ipfound.Text = line1.Replace("IP Address : ", "".Trim)
+                            ipfound.Text = line1.Replace("IP Address : ", "")
                             Exit For
                         End If
                     End If
@@ -519,9 +518,9 @@ Public Class Form1
         End Try
         Try
             If extIP.Contains(".") Then
-                installmessage = installmessage & vbCrLf & "" & "PUBLIC IP " & extIP & " | "
+                installmessage = installmessage & vbCrLf & "PUBLIC IP " & extIP & " | "
             Else
-                installmessage = installmessage & vbCrLf & "" & "PUBLIC IP N/A | "
+                installmessage = installmessage & vbCrLf & "PUBLIC IP N/A | "
             End If
         Catch ex As Exception
 
@@ -530,7 +529,7 @@ Public Class Form1
 
         ''''''''''''Hostname
         Try
-            installmessage = installmessage & vbCrLf & "Host " & System.Environment.MachineName.ToString & " | "
+            installmessage = installmessage & vbCrLf & "Host " & System.Environment.MachineName & " | "
         Catch ex As Exception
         End Try
 
