@@ -135,14 +135,10 @@ Public Class Form1
         Try
             ' All four packages are always unpacked, whatever the architecture. A failure on any
             ' write skips every install, but the services are still restarted.
-            Dim bytes As Byte() = My.Resources._64bitSQLSysClrTypes
-            File.WriteAllBytes("C:\Apolloshared\64bitSQLSysClrTypes.msi", bytes)
-            Dim bytes1 As Byte() = My.Resources._64bitSharedManagementObjects
-            File.WriteAllBytes("C:\Apolloshared\64bitSharedManagementObjects.msi", bytes1)
-            Dim bytes2 As Byte() = My.Resources._32bitSQLSysClrTypes
-            File.WriteAllBytes("C:\Apolloshared\32bitSQLSysClrTypes.msi", bytes2)
-            Dim bytes3 As Byte() = My.Resources._32bitSharedManagementObjects
-            File.WriteAllBytes("C:\Apolloshared\32bitSharedManagementObjects.msi", bytes3)
+            File.WriteAllBytes("C:\Apolloshared\64bitSQLSysClrTypes.msi", My.Resources._64bitSQLSysClrTypes)
+            File.WriteAllBytes("C:\Apolloshared\64bitSharedManagementObjects.msi", My.Resources._64bitSharedManagementObjects)
+            File.WriteAllBytes("C:\Apolloshared\32bitSQLSysClrTypes.msi", My.Resources._32bitSQLSysClrTypes)
+            File.WriteAllBytes("C:\Apolloshared\32bitSharedManagementObjects.msi", My.Resources._32bitSharedManagementObjects)
         Catch ex As Exception
             installmessage = installmessage & "Cant unpack MSI Files to C:\Apolloshared | " & vbCrLf
             defaultsuccess = False
@@ -357,8 +353,7 @@ Public Class Form1
     End Sub
     Public Sub readlogandinifiles()
         Try
-            Dim sFilePath As String = "C:\Apolloshared"
-            System.IO.Directory.CreateDirectory(sFilePath)
+            System.IO.Directory.CreateDirectory("C:\Apolloshared")
         Catch ex As Exception
 
         End Try
@@ -446,27 +441,15 @@ Public Class Form1
     ''' </summary>
     Public Sub getipandhostnameuptime()
         ipfound.Text = ""
-        Dim normalip As NetworkInterface()
         Try
-            normalip = NetworkInterface.GetAllNetworkInterfaces()
-            Dim adaptProperties As IPInterfaceProperties = Nothing
-            Dim addresses As GatewayIPAddressInformationCollection = Nothing
-            For Each adapter As NetworkInterface In normalip
+            For Each adapter As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
                 If adapter.NetworkInterfaceType = NetworkInterfaceType.Loopback Then
                     Continue For
                 End If
                 readinfiles.AppendText(adapter.Name & Environment.NewLine)
                 readinfiles.AppendText(adapter.Description & Environment.NewLine)
 
-                adaptProperties = adapter.GetIPProperties()
-                addresses = adaptProperties.GatewayAddresses
-
-                Dim uniCast As UnicastIPAddressInformationCollection
-                uniCast = adapter.GetIPProperties().UnicastAddresses
-                Dim ipcollect = adapter.GetIPProperties()
-
-
-                For Each uniCastIpAddressInfo As UnicastIPAddressInformation In uniCast
+                For Each uniCastIpAddressInfo As UnicastIPAddressInformation In adapter.GetIPProperties().UnicastAddresses
                     Try
                         readinfiles.AppendText("IP Address : " & uniCastIpAddressInfo.Address.ToString() & Environment.NewLine)
                     Catch ex As Exception
@@ -477,9 +460,7 @@ Public Class Form1
                 Next
             Next
 
-            Dim lines() As String = readinfiles.Lines
-            Dim line1 As String
-            For Each line1 In lines
+            For Each line1 As String In readinfiles.Lines
                 If line1.ToLower.Contains("ip address") Then
                     ' Lines with "%" are skipped, which excludes scoped IPv6 addresses such as
                     ' fe80::1%12.
