@@ -42,7 +42,7 @@ Public Class Form1
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Call getprogfilepath()
         Call readlogandinifiles()
-        Call getipandhostnameuptime()
+        Call getipandhostname()
         Call osversioncheck()
         Call getversionofsqlserverinstalled()
         Call runmsi()
@@ -71,23 +71,23 @@ Public Class Form1
     End Sub
     Public Sub getversionofsqlserverinstalled()
 
-        Dim sourceconstring As String = "Data Source=.\APOLLOMED;Initial Catalog=master;Trusted_Connection=yes;Connection Timeout=5"
-        Dim SourceConfigcon As New SqlConnection(sourceconstring)
+        Dim masterconstring As String = "Data Source=.\APOLLOMED;Initial Catalog=master;Trusted_Connection=yes;Connection Timeout=5"
+        Dim mastercon As New SqlConnection(masterconstring)
         Try
-            Dim PathQuerySource As String = "SELECT @@version"
-            Dim PathcomandSource As New SqlDataAdapter(PathQuerySource, SourceConfigcon)
-            Dim getdirectoryDS As New DataSet
-            PathcomandSource.Fill(getdirectoryDS, "getdirectory")
+            Dim VersionQuery As String = "SELECT @@version"
+            Dim VersionAdapter As New SqlDataAdapter(VersionQuery, mastercon)
+            Dim versionDS As New DataSet
+            VersionAdapter.Fill(versionDS, "version")
             ' Keeps the @@version text up to the character before the first "-". For example,
             ' "Microsoft SQL Server 2014 - 12.0..." becomes "Microsoft SQL Server 2014". If there
             ' is no "-", Substring gets a negative length and throws, so the default text stays.
-            sqlserversion = getdirectoryDS.Tables("getdirectory").Rows(0).Item(0).ToString.Substring(0, getdirectoryDS.Tables("getdirectory").Rows(0).Item(0).ToString.IndexOf("-") - 1)
-            PathcomandSource.Dispose()
-            SourceConfigcon.Close()
+            sqlserversion = versionDS.Tables("version").Rows(0).Item(0).ToString.Substring(0, versionDS.Tables("version").Rows(0).Item(0).ToString.IndexOf("-") - 1)
+            VersionAdapter.Dispose()
+            mastercon.Close()
         Catch ex As Exception
-            SourceConfigcon.Close()
+            mastercon.Close()
         Finally
-            SourceConfigcon.Close()
+            mastercon.Close()
         End Try
 
 
@@ -98,11 +98,11 @@ Public Class Form1
         ' Any exception from this query, including a failed connection, is reported as "NO EDTV2
         ' DB Found".
         Try
-            Dim PathQuerySourceedtv2 As String = "SELECT @@version FROM EDTV2.dbo.SourceConfiguration"
-            Dim PathcomandSourceedtv2 As New SqlDataAdapter(PathQuerySourceedtv2, SourceConfigconedtv2)
-            Dim getdirectoryDSedtv2 As New DataSet
-            PathcomandSourceedtv2.Fill(getdirectoryDSedtv2, "getdirectory")
-            PathcomandSourceedtv2.Dispose()
+            Dim EDTV2Query As String = "SELECT @@version FROM EDTV2.dbo.SourceConfiguration"
+            Dim EDTV2Adapter As New SqlDataAdapter(EDTV2Query, SourceConfigconedtv2)
+            Dim EDTV2DS As New DataSet
+            EDTV2Adapter.Fill(EDTV2DS, "SourceConfiguration")
+            EDTV2Adapter.Dispose()
             SourceConfigconedtv2.Close()
             sqlserversion = sqlserversion & " - EDTV2 DB Found OK"
         Catch ex As Exception
@@ -439,7 +439,7 @@ Public Class Form1
     ''' readinfiles already holds the INI text, and adapter lines are appended after it. The scan
     ''' below therefore also sees INI lines, but only lines containing "ip address" are used.
     ''' </summary>
-    Public Sub getipandhostnameuptime()
+    Public Sub getipandhostname()
         ipfound.Text = ""
         Try
             For Each adapter As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
