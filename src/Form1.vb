@@ -465,14 +465,15 @@ Public Class Form1
                     ' Lines with "%" are skipped, which excludes scoped IPv6 addresses such as
                     ' fe80::1%12.
                     If Not line1.Contains("%") Then
-                        If line1.Replace("IP Address : ", "").StartsWith("192.") Then
-                            ipfound.Text = line1.Replace("IP Address : ", "")
+                        Dim address = line1.Replace("IP Address : ", "")
+                        If address.StartsWith("192.") Then
+                            ipfound.Text = address
                         End If
-                        If line1.Replace("IP Address : ", "").StartsWith("172.") Then
-                            ipfound.Text = line1.Replace("IP Address : ", "")
+                        If address.StartsWith("172.") Then
+                            ipfound.Text = address
                         End If
-                        If line1.Replace("IP Address : ", "").StartsWith("10.") Then
-                            ipfound.Text = line1.Replace("IP Address : ", "")
+                        If address.StartsWith("10.") Then
+                            ipfound.Text = address
                             Exit For
                         End If
                     End If
